@@ -13,7 +13,7 @@ Module DBFunctionMx
     ''' </summary>
     Public Function DBOpen(ByRef cn As SqliteConnection, ByVal name As String, ByVal path As String, ByVal errNo As String) As Boolean
         Try
-            cn = New SqliteConnection(New SqliteConnectionStringBuilder With {.DataSource = DBFullPath, .Mode = SqliteOpenMode.ReadWrite}.ToString)
+            cn = New SqliteConnection(New SqliteConnectionStringBuilder With {.DataSource = DBFullPath, .Mode = SqliteOpenMode.ReadWrite, .Pooling = False}.ToString)
             cn.Open()
             Return True
         Catch ex As Exception
