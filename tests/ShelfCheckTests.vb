@@ -4,8 +4,10 @@ Imports System.Threading
 
 ''' <summary>
 ''' Each test starts from a database made from the schema at the program's own path, holding items
-''' A'1 (lots in grades 1 and 2), B2 (one lot) and C3 (no lots), with every stored total at 99.
-''' Dialogs are answered with xdotool, so the tests need a display (xvfb-run).
+''' A'1 (lots in grades 1 and 2), B2 (one lot) and C3 (no lots), with every stored total at 99,
+''' and from a settings profile with ShelfCheck=1 and LogFileNo=3.
+''' Dialogs are answered with xdotool, so the tests need a display (xvfb-run). The profile that
+''' the program changes is read as a file: libodbcinst may still hold its earlier values here.
 ''' </summary>
 Public Class ShelfCheckTests
     ' The program's captions as patterns: X's WM_NAME, which xdotool searches, keeps only the ASCII
@@ -20,9 +22,10 @@ Public Class ShelfCheckTests
         DBFullPath = Folder & "\MatexDatabase.matex"
         DBName = "MatexDatabase"
         File.Delete(DBFullPath)
-        File.Delete(Folder & "\MatexLogFile.txt")
-        ' An existing profile file keeps SetReg from showing its file access message.
-        File.WriteAllText(ProfileFile, "")
+        File.Delete(Folder & "\MatexLogFile3.txt")
+        File.Delete(Folder & "\MatexLogFile4.txt")
+        ' An existing profile file also keeps SetReg from showing its file access message.
+        File.WriteAllText(ProfileFile, "[REG]" & vbLf & "ShelfCheck=1" & vbLf & "LogFileNo=3" & vbLf)
         Sql(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MatexDatabase.sql")))
         For Each code In {"A'1", "B2", "C3"}
             Sql("INSERT INTO PartsInfo VALUES (@p0, 'name', 0, 99, 'pc', 2, 0, 0, 0, 0, 0, '')", code)
@@ -40,6 +43,7 @@ Public Class ShelfCheckTests
         RunProgram(Caption, "Return", Caption, "Return")
         Assert.Equal("A'1:1=8 A'1:2=2 B2:1=7 C3:1=0", Sql("SELECT PCode || ':' || Grade || '=' || StockCount FROM StockSumTbl"))
         Assert.Equal("A'1=10 B2=7 C3=0", Sql("SELECT PCode || '=' || PStock FROM PartsInfo"))
+        Assert.Contains("ShelfCheck=0", File.ReadAllText(ProfileFile))
     End Sub
 
     <Fact>
@@ -49,10 +53,12 @@ Public Class ShelfCheckTests
     End Sub
 
     <Fact>
-    Public Sub MissingDatabaseShowsAndLogsError4000AndEnds()
+    Public Sub MissingDatabaseShowsAndLogsError4000InTheNextLogFileAndEnds()
         File.Delete(DBFullPath)
+        File.WriteAllText(Folder & "\MatexLogFile3.txt", New String("x"c, 1024 * 1024 + 1))
         RunProgram(Caption, "Return", ErrorCaption, "Return")
-        Assert.Contains(" : 4000 _ SQLite Error 14", File.ReadAllText(Folder & "\MatexLogFile.txt"))
+        Assert.Contains(" : 4000 _ SQLite Error 14", Assert.Single(File.ReadAllLines(Folder & "\MatexLogFile4.txt")))
+        Assert.Contains("ShelfCheck=1" & vbLf & "LogFileNo=4", File.ReadAllText(ProfileFile))
     End Sub
 
     <Fact>
@@ -92,8 +98,16 @@ Public Class ShelfCheckTests
         Answer(ErrorCaption, "Return", New List(Of String))
         Assert.True(call1.Join(10000))
         Assert.False(result)
-        Assert.Contains(" : 4001 _ SQLite Error 1: 'no such table: NoSuchTable'.", File.ReadAllText(Folder & "\MatexLogFile.txt"))
+        Assert.EndsWith(" : 4001 _ SQLite Error 1: 'no such table: NoSuchTable'.", Assert.Single(File.ReadAllLines(Folder & "\MatexLogFile3.txt")))
         Assert.True(DBFunctionMx.DBClose(cn1, "4006"))
+    End Sub
+
+    <Fact>
+    Public Sub ProfileValueIsReadBackAndDeleteLeavesItEmpty()
+        Assert.True(SetReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime, "25"))
+        Assert.Equal("25", GetReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime))
+        Assert.True(DeleteReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime))
+        Assert.Equal("", GetReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime))
     End Sub
 
     ''' <summary>
