@@ -70,10 +70,10 @@ Module RegAccess7
     ''' <param name="Filename">対象のiniファイル名</param>
     ''' <param name="Rslt">True：成功, False：失敗</param>
     Private Sub PutIni(ByVal ApName As String, ByVal KeyName As String, ByVal Param As String, ByVal Filename As String, ByRef Rslt As Boolean)
-        ' Rslt turns False only when the call throws.
+        ' Rslt turns False when the call throws or returns 0.
         Rslt = True
         Try
-            WritePrivateProfileString(ApName, KeyName, Param, Filename)
+            If WritePrivateProfileString(ApName, KeyName, Param, Filename) = 0 Then Rslt = False
         Catch oExcept As Exception
             Rslt = False
         End Try
@@ -221,6 +221,8 @@ Module RegAccess7
     Public Function DeleteRegX(ByRef key As String, ByRef nm As String) As Boolean
         Dim regKey As RegistryKey
         regKey = Registry.CurrentUser.OpenSubKey(key, True)
+        ' Nothing means the key does not exist, so there is no value to delete.
+        If regKey Is Nothing Then Return True
         ' The False arguments make each removal do nothing when nm is absent. DeleteSubKey also
         ' removes a subkey named nm if it has no subkeys of its own.
         regKey.DeleteValue(nm, False)

@@ -108,6 +108,8 @@ Public Class ShelfCheckTests
         Assert.Equal("25", GetReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime))
         Assert.True(DeleteReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime))
         Assert.Equal("", GetReg(ShelfCheckl.RegKey, ShelfCheckl.RegRunTime))
+        ' A registry key that does not exist holds no value to delete.
+        Assert.True(DeleteRegX("Software\NoSuchKey", ShelfCheckl.RegRunTime))
     End Sub
 
     ''' <summary>
