@@ -12,7 +12,7 @@ Imports System.Security.AccessControl
 ''' common application data, which every user of the machine shares. The names ending in X use the
 ''' current user's registry hive.
 ''' </summary>
-Module RegAccess7
+Module RegAccess
 #Region "API宣言"
     ''' <summary>
     ''' iniファイルに書き込む(文字列)
